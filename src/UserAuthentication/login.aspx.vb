@@ -35,7 +35,7 @@ Partial Class UserAuthentication_login
             If Char.IsControl(c) OrElse Char.IsWhiteSpace(c) Then Return False
         Next
         Dim u As Uri = Nothing
-        If Uri.TryCreate(url, UriKind.Absolute, u) Then
+        If Not url.StartsWith("/") AndAlso Uri.TryCreate(url, UriKind.Absolute, u) Then
             Return (u.Scheme = Uri.UriSchemeHttp OrElse u.Scheme = Uri.UriSchemeHttps) AndAlso
                 String.Equals(u.Host, Request.Url.Host, StringComparison.OrdinalIgnoreCase)
         End If
