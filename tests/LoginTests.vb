@@ -64,6 +64,7 @@ Public Class LoginTests
         Dim sent = Cookies(response)
         Assert.Equal({"dorvono_userinfo_username=admin", "dorvono_userinfo_userpass=EAEB8C1250F18A13B72C212CEB85F4CFC100F817"}, sent.Keys)
         Assert.All(sent.Values, Sub(expires) Assert.InRange(expires, Now.AddDays(3).AddMinutes(-5), Now.AddDays(3).AddMinutes(5)))
+        Assert.Contains(response.Headers.GetValues("Set-Cookie"), Function(c) c.StartsWith("dorvono_userinfo_userpass=") AndAlso c.Contains("HttpOnly"))
     End Sub
 
     <Fact>

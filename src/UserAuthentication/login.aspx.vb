@@ -19,6 +19,7 @@ Partial Class UserAuthentication_login
                 Response.Cookies("dorvono_userinfo_username").Expires = DateTime.Now.AddDays(3)
                 Response.Cookies("dorvono_userinfo_userpass").Value = oath_enc.strEncrypt(user_password.Text)
                 Response.Cookies("dorvono_userinfo_userpass").Expires = DateTime.Now.AddDays(3)
+                Response.Cookies("dorvono_userinfo_userpass").HttpOnly = True
                 If Request.QueryString("redir") IsNot Nothing AndAlso IsLocalUrl(Request.QueryString("redir").ToString) Then
                     Response.Redirect(Request.QueryString("redir").ToString)
                 Else
