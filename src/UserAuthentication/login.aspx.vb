@@ -1,6 +1,4 @@
 Imports System
-Imports System.Security.Cryptography
-Imports System.Security.Cryptography.X509Certificates
 
 Partial Class UserAuthentication_login
     Inherits System.Web.UI.Page
