@@ -18,8 +18,8 @@ Partial Class UserAuthentication_login
                 Response.Cookies("dorvono_userinfo_userpass").Value = oath_enc.strEncrypt(user_password.Text)
                 Response.Cookies("dorvono_userinfo_userpass").Expires = DateTime.Now.AddDays(3)
                 Response.Cookies("dorvono_userinfo_userpass").HttpOnly = True
-                If Request.QueryString("redir") IsNot Nothing AndAlso IsLocalUrl(Request.QueryString("redir").ToString) Then
-                    Response.Redirect(Request.QueryString("redir").ToString)
+                If Request.QueryString("redir") IsNot Nothing AndAlso IsLocalUrl(Request.QueryString("redir")) Then
+                    Response.Redirect(Request.QueryString("redir"))
                 Else
                     Response.Redirect("../")
                 End If
@@ -44,7 +44,7 @@ Partial Class UserAuthentication_login
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If Request.QueryString("action") IsNot Nothing Then
-            If Request.QueryString("action").ToString = "logout" Then
+            If Request.QueryString("action") = "logout" Then
                 Response.Cookies("dorvono_userinfo_username").Expires = DateTime.Now.AddDays(-1)
                 Response.Cookies("dorvono_userinfo_userpass").Expires = DateTime.Now.AddDays(-1)
                 Response.Redirect("../")
